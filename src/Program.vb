@@ -4,6 +4,7 @@ Module Program
         ' The process list includes this copy, so more than one entry means another copy is
         ' already running.
         If PrevInstance() = True Then Exit Sub
+        NewDirGame()
         Using game As New Game1
             game.Run()
         End Using

@@ -66,13 +66,7 @@ Public Class Game1
                 If klik Then Boi()
             Case 2
                 If klik Then Vistrel()
-                If Gran <= 0 Then
-                    Vict = True
-                    vicS.Play()
-                    Konec()
-                ElseIf (MyTankov = 0 And T.Vid = 4) Or esc Then
-                    Konec()
-                End If
+                If esc Then Konec()
         End Select
     End Sub
 
@@ -97,6 +91,17 @@ Public Class Game1
         Next
         TankM.Play()
         Scene = 2
+    End Sub
+
+    ''' <summary>Victory when the front is broken, defeat once the last tank's tow has left.</summary>
+    Private Sub Itog()
+        If Gran <= 0 Then
+            Vict = True
+            vicS.Play()
+            Konec()
+        ElseIf MyTankov = 0 And T.Vid = 4 Then
+            Konec()
+        End If
     End Sub
 
     Private Sub Konec()
@@ -124,6 +129,8 @@ Public Class Game1
                 For i As Integer = 0 To 8
                     vTehnika(i).Draw(i)
                 Next
+                ' Here, after the vehicles have counted the kills of the last frame's shells.
+                Itog()
                 T.DrawTank()
                 For Each o In SnVr : o.Draw() : Next
                 For Each o In Rok : o.Draw() : Next

@@ -75,20 +75,21 @@ Public Class MenuTests
     Public Sub VictoryDefeatAndEscSaveAndReturnToTheMenu()
         G.Boi()
         MyTankov = 2 : PodT = 4 : Gran = 0
-        G.Kadr(False)
+        vTehnika(0).Tip = 1 : vTehnika(0).Vid = 9 : vTehnika(0).t = 255
+        G.Game.RunOneFrame()
         Assert.Equal(0, Scene)
         Assert.True(Vict)
-        Assert.Equal(4, FilR.GetInteger("Re", "T", 0))
+        Assert.Equal(5, FilR.GetInteger("Re", "T", 0))
         G.Boi()
         Assert.Equal(2, MyTankov)
-        Assert.Equal(4, PodT)
+        Assert.Equal(5, PodT)
         Assert.False(Vict)
 
-        MyTankov = 0 : T.Vid = 3
-        G.Kadr(False)
+        MyTankov = 0 : T.Vid = 3 : T.Mesto.X = 300
+        G.Game.RunOneFrame()
         Assert.Equal(2, Scene)
-        T.Vid = 4
-        G.Kadr(False)
+        T.Vid = 4 : T.Mesto.X = -100
+        G.Game.RunOneFrame()
         Assert.Equal(0, Scene)
         Assert.False(Vict)
         Assert.Equal(0, FilR.GetInteger("Re", "M", 9))

@@ -436,7 +436,7 @@ Public Class Panzer
                     B(i, 3) = Rnd.Next(21, 50)
                     B(i, 4) = (Rnd.NextDouble() + V) / 21
                     B(i, 5) = Rnd.NextDouble() / 54
-                    If Rnd.Next(1) = 0 Then B(i, 5) *= -1
+                    If Rnd.Next(2) = 0 Then B(i, 5) *= -1
                     ' The x speed is always turned negative, so smoke drifts left, at (0 to 1 +
                     ' V)/21 per fps unit; the small gain on each frame slows that drift.
                     B(i, 4) *= -1

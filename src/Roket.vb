@@ -28,7 +28,6 @@ Public Class Roket
         ' An MprY below 1 marks the rocket inactive; otherwise MprY is the Y where it lands.
         If MprY < 1.0F Then Exit Sub
         ResursGame.spriteBatch.Draw(ResursGame.poleT, M, New Rectangle(440, 720, 9, 20), Color.FromNonPremultiplied(255, 255, 255, 99))
-        Call Dimit()
         M.Y += v * ResursGame.fps
         M.X += vX * ResursGame.fps
         If M.Y > MprY Then
@@ -87,7 +86,7 @@ Public Class Roket
                     B(i, 3) = ResursGame.Rnd.Next(21, 50)
                     B(i, 4) = ResursGame.Rnd.NextDouble() / 21
                     B(i, 5) = ResursGame.Rnd.NextDouble() / 54
-                    If ResursGame.Rnd.Next(1) = 0 Then B(i, 5) *= -1.0F
+                    If ResursGame.Rnd.Next(2) = 0 Then B(i, 5) *= -1.0F
                     B(i, 4) *= -1.0F
                 End If
             End If
